@@ -19,7 +19,7 @@ Module Modulo_Funzioni
     Public Const gRataAnticipata As Integer = 1
 
     Public Function ApplicationPath() As String
-        Dim percorso As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
+        Dim percorso As String = System.Reflection.Assembly.GetExecutingAssembly().Location
 
         Dim str As String = System.IO.Path.GetDirectoryName(percorso)
         Return str
