@@ -174,7 +174,7 @@ Partial Public Class frmCalcoli
 
                     iRet = TrovaDatiServiziGruppi(CodFin, 2, CodServizioLoc)
                     CodZonaLoc = TrovaZona(2, CodServizioLoc, CodProvincia)
-                    TrovaCostoServizioMesiZona(2, CodServizioLoc, CodProvincia, iRet, cValoreVettura)
+                    TrovaCostoServizioMesiZona(2, CodServizioLoc, CodZonaLoc, iRet, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
@@ -225,7 +225,7 @@ Partial Public Class frmCalcoli
         rsPer.Open(sQuery, xConn, InTheHand.AdoceNet.LockType.ReadOnly, System.Data.CommandType.Text)
 
         If rsPer.Count > 0 Then
-            Ck_Perfetto.Text = rsPer.Fields("SERVIZIO").Value
+            Lbl_Perfetto.Text = rsPer.Fields("SERVIZIO").Value
             bPerMeseLoc = rsPer.Fields("DIPENDE_DA_MESI").Value
             bPerZonaLoc = rsPer.Fields("DIPENDE_DA_ZONA").Value
         Else
@@ -303,7 +303,7 @@ Partial Public Class frmCalcoli
                 If Ck_Perfetto.CheckState = CheckState.Checked And cValoreDaFinanziare > 0 Then
                     Dim CodZonaLoc As Long
                     CodZonaLoc = TrovaZona(1, CodPerfetto, CodProvincia)
-                    TrovaCostoServizioMesiZona(1, CodPerfetto, CodProvincia, False, cValoreVettura)
+                    TrovaCostoServizioMesiZona(1, CodPerfetto, CodZonaLoc, False, cValoreVettura)
                 Else
                     RataPerfetto = 0
                 End If
@@ -381,11 +381,11 @@ Partial Public Class frmCalcoli
 
     ''' <summary>
     ''' Sums the base instalment and the three service instalments into the total and shows the
-    ''' balloon; with ErroreTotFin everything is shown as 0.
+    ''' balloon; with ErroreTotFin or ErroreAnticipo everything is shown as 0.
     ''' </summary>
     Public Sub ImpostaRate()
 
-        If ErroreTotFin Then
+        If ErroreTotFin Or ErroreAnticipo Then
 
             RataTotale = 0
             sTaegPerc = 0
@@ -499,6 +499,7 @@ Partial Public Class frmCalcoli
             Rata_Tipo_Pagamento.Text = ""
         End If
         ' Spese Bolli
+        Lbl_Bolli.Text = DesSpese
         If SpeseBolli <> 0 And cTotaleDaFinanziare <> 0 Then
             Spese_Bolli.Text = Format(SpeseBolli, WelratixMaschera)
         Else

@@ -2,7 +2,6 @@ Public Class AvvioTest
 
     <Fact>
     Public Sub LAvvioMostraIDealerEGliElenchiDelPrimo()
-        CreaDatabase("Dati_Finanziari.sql", "Dati_Test.sql")
         Using form = ApriForm()
             Assert.Equal(2, form.Elenco_Dealer.Items.Count)
             Assert.Equal("F020 - BIANCHI SPA", form.Elenco_Dealer.Text)
@@ -19,7 +18,8 @@ Public Class AvvioTest
     <Fact>
     Public Sub SuUnDatabaseVuotoIlDealerNonEConfigurato()
         CreaDatabase("Dati_Finanziari.sql")
-        Using form = ApriForm()
+        Using form As New Archimede.frmCalcoli
+            form.Show()
             Assert.Equal("Dlr Non Conf.", form.Elenco_Dealer.Text)
             Assert.Equal(0, form.Elenco_Car_Line.Items.Count)
         End Using
