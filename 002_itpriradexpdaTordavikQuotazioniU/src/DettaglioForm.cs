@@ -5,6 +5,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
   using System.Drawing;
   using System.Windows.Forms;
   using it.priradex.pda.utils;
+  using it.priradex.pda.data;
   using it.priradex.pda.Tordavik.QuotazioniUsato;
   using System.IO;
 

@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using Microsoft.WindowsCE.Forms;
 using it.priradex.pda.utils;
+using it.priradex.pda.data;
 
 namespace it.priradex.pda.Tordavik.QuotazioniUsato
 {

@@ -75,6 +75,17 @@ namespace it.priradex.pda.utils
              catch (System.Exception) { return System.DateTime.MinValue; }
          }
 
+         /// <summary>
+         /// Mese e anno dell'edizione dei dati, dalla data di esportazione
+         /// </summary>
+         public static string Month(string Database)
+         {
+             System.DateTime data = ExportDateFormatG(Database);
+             if (data.Equals(System.DateTime.MinValue))
+                 return "Non disponibile";
+             return data.ToString("MMMM yyyy");
+         }
+
          private string DbSetting(string DatabaseName, string field)
         {
             string res = "Non disponibile";

@@ -28,7 +28,7 @@ namespace it.priradex.pda.utils
         {
 			get
 			{
-                return Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase) + "\\";
+                return Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + "\\";
 			}
         }
 
