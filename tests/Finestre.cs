@@ -33,11 +33,6 @@ public static class Finestre
 		campo.Text = testo;
 		Evento(campo, "OnLostFocus");
 	}
-
-	public static void Clic(Control controllo)
-	{
-		controllo.GetType().GetMethod("OnClick", Tutti, null, new[] { typeof(EventArgs) }, null).Invoke(controllo, new object[] { EventArgs.Empty });
-	}
 }
 
 /// <summary>

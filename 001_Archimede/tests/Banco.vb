@@ -40,6 +40,11 @@ Module Banco
         GetType(Control).GetMethod(nome, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(campo, New Object() {EventArgs.Empty})
     End Sub
 
+    ''' <summary>What a list shows, item after item.</summary>
+    Public Function Voci(ByVal elenco As ComboBox) As String
+        Return String.Join(", ", elenco.Items.Cast(Of Archimede.ArrayCombo).Select(Function(v) v.Des))
+    End Function
+
     ''' <summary>Page 2 of a plan, with a car price whose down payment is the plan's default.</summary>
     Public Sub Pagina2(ByVal form As Archimede.frmCalcoli, ByVal piano As String, ByVal prezzo As String)
         form.Elenco_Piani.SelectedIndex = form.Elenco_Piani.FindStringExact(piano)

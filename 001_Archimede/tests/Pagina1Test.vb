@@ -1,9 +1,5 @@
 Public Class Pagina1Test
 
-    Private Shared Function Voci(ByVal elenco As ComboBox) As String
-        Return String.Join(", ", elenco.Items.Cast(Of Archimede.ArrayCombo).Select(Function(v) v.Des))
-    End Function
-
     <Fact>
     Public Sub IlDealerRiempieProvinciaEIPianiValidiOggi()
         Using form = ApriForm()

@@ -5,7 +5,7 @@ Public Class Pagina2Test
         Using form = ApriForm()
             ' Promo: 48 months at TAN 3,90, pivot 8 % from MESI_CONTRIBUTI, 0,25 % substitute tax.
             Pagina2(form, "Promo", "20000")
-            Assert.Equal("12 Mesi, 24 Mesi, 36 Mesi, 48 Mesi", String.Join(", ", form.Elenco_Durate.Items.Cast(Of Archimede.ArrayCombo).Select(Function(v) v.Des)))
+            Assert.Equal("12 Mesi, 24 Mesi, 36 Mesi, 48 Mesi", Voci(form.Elenco_Durate))
             Assert.Equal("48 Mesi", form.Elenco_Durate.Text)
             Assert.Equal("3,90", form.Tan.Text)
             Assert.Equal("NP", form.Elenco_Balloon.Text)
@@ -54,8 +54,8 @@ Public Class Pagina2Test
         Using form = ApriForm()
             form.Elenco_Tipi_Piano.SelectedIndex = 1
             Pagina2(form, "Leasing Easy", "20000")
-            Assert.Equal("24 Mesi, 36 Mesi, 48 Mesi", String.Join(", ", form.Elenco_Durate.Items.Cast(Of Archimede.ArrayCombo).Select(Function(v) v.Des)))
-            Assert.Equal("30,00 %, 25,00 %, 20,00 %", String.Join(", ", form.Elenco_Balloon.Items.Cast(Of Archimede.ArrayCombo).Select(Function(v) v.Des)))
+            Assert.Equal("24 Mesi, 36 Mesi, 48 Mesi", Voci(form.Elenco_Durate))
+            Assert.Equal("30,00 %, 25,00 %, 20,00 %", Voci(form.Elenco_Balloon))
             Assert.Equal("25,00 %", form.Elenco_Balloon.Text)
             ' 10 % down payment: 18.000 + 250 of fees; the balloon is 25 % of 18.250.
             Assert.Equal("€ 4.562,50", form.Importo_Vfg.Text)

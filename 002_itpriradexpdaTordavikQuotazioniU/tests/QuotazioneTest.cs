@@ -25,7 +25,7 @@ public class QuotazioneTest
 		{
 			foreach (string campo in new[] { "tbQuotazione", "tbVarKm", "tbSpese", "tbTotale" })
 				valori.Add(Finestre.Campo<TextBox>(q, campo).Text.Trim());
-			Finestre.Clic(Finestre.Campo<CheckBox>(q, "cbSpese"));
+			Finestre.Evento(Finestre.Campo<CheckBox>(q, "cbSpese"), "OnClick");
 			valori.Add(Finestre.Campo<TextBox>(q, "tbTotale").Text.Trim());
 			valori.Add(Finestre.Campo<Label>(q, "lblAuto").Text);
 			q.Close();
