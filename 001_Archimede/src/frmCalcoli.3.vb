@@ -721,6 +721,7 @@ Partial Public Class frmCalcoli
         Me.Menu = Me.MainMenu1
         Me.MinimizeBox = False
         Me.Text = "Archimede"
+        Me.ClientSize = New System.Drawing.Size(240, 270)
 
     End Sub
 

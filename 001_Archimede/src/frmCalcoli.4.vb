@@ -307,7 +307,8 @@ Partial Public Class frmCalcoli
             sQuery = "SELECT COD_CAR_LINE, DES_COMMERCIALE, COMMERCIALE "
             sQuery = sQuery & " FROM CAR_LINE"
             sQuery = sQuery & " WHERE COD_FINANZIARIA = " & CodFin
-            ' COMMERCIALE DESC puts commercial car lines first, then alphabetical by description.
+            ' Access stores True as -1, so COMMERCIALE DESC puts the other car lines before the
+            ' commercial ones, each alphabetical by description.
             sQuery = sQuery & " ORDER BY COMMERCIALE DESC, DES_COMMERCIALE"
             rsRec = New Recordset
             rsRec.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)

@@ -564,7 +564,7 @@ Partial Public Class frmCalcoli
             ImpostaManutenzione(True)
             ImpostaAssicurazione(True)
             NonCalcolareRata = False
-            ImpostaRate()
+            LostFocusAnticipo()
             Cursor.Current = Cursors.Default
         End If
 

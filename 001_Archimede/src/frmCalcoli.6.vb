@@ -172,6 +172,7 @@ Partial Public Class frmCalcoli
         ' The body runs once and repeats only through Continue While in case 2.
         While 1
             RicalcoloInCorso = True
+            RataBudget = CDec(Rata_Budget.Text)
 
             'Sottraggo al Budget Totale il Valore delle Rate Opzionali
             RataBudget = RataBudget - RataPerfetto

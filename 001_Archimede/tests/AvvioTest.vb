@@ -8,10 +8,10 @@ Public Class AvvioTest
             Assert.Equal("TO", form.Elenco_Provincie.Text)
             Assert.Equal("Nuovo", form.Elenco_Nuovo_Usato.Text)
             Assert.Equal(3, form.Elenco_Car_Line.Items.Count)
-            Assert.Equal("TRANSIT", form.Elenco_Car_Line.Text)
+            Assert.Equal("FIESTA", form.Elenco_Car_Line.Text)
             Assert.Equal(2, form.Elenco_Tipi_Piano.Items.Count)
             Assert.Equal("Finanziamento", form.Elenco_Tipi_Piano.Text)
-            Assert.Equal("RID", form.Elenco_Tipi_Pagamento.Text)
+            Assert.Equal("Bollettino", form.Elenco_Tipi_Pagamento.Text)
         End Using
     End Sub
 

@@ -18,14 +18,16 @@ Public Class BudgetTest
     Public Sub BloccaDurataTrovaLAnticipo()
         Using form = ApriForm(), risposta As New Risposta(DialogResult.Yes)
             Pagina2(form, "Standard", "20000")
+            form.Elenco_Assicurazione.SelectedIndex = form.Elenco_Assicurazione.FindStringExact("Protezione Credito")
             form.TabControl1.SelectedIndex = 3
-            Scrivi(form.Rata_Budget, "400")
+            Scrivi(form.Rata_Budget, "450")
             form.RadioButton2.Checked = True
             form.cmdRicalcolaRata.PerformClick()
-            ' 387,50 for 36 months carries 12.737,52: the down payment is 20.300 less that.
-            Assert.Contains("l'Anticipo al valore di € 7.562,48", risposta.Messaggi.Single())
-            Assert.Equal("€ 7.562,48", form.Anticipo.Text)
-            Assert.Equal("€ 400,00", form.Rata_Totale.Text)
+            ' The insurance is 0,12 % of the amount, so each pass takes 450 less the services afresh:
+            ' 420,90 for 36 months carries 13.835,41, and 0,12 % of that is 16,60.
+            Assert.Contains("l'Anticipo al valore di € 6.464,59", risposta.Messaggi.Single())
+            Assert.Equal("€ 6.464,59", form.Anticipo.Text)
+            Assert.Equal("€ 450,00", form.Rata_Totale.Text)
         End Using
     End Sub
 

@@ -12,7 +12,8 @@ Public Class Pagina2Test
             Assert.Equal("€ 4.000,00", form.Anticipo.Text)
             ' 16.300 at 3,9 % for 48 months: 367,31; Perfetto is checked by default and costs 12,50.
             Assert.Equal("€ 379,81", form.Rata_Totale.Text)
-            Assert.Equal("5,24", form.TaegPerc.Text)
+            ' The TAEG counts the DEFAULT payment type's 3,50 on each instalment.
+            Assert.Equal("5,45", form.TaegPerc.Text)
             form.Ck_Perfetto.CheckState = CheckState.Unchecked
             Assert.Equal("€ 367,31", form.Rata_Totale.Text)
 
@@ -46,6 +47,13 @@ Public Class Pagina2Test
             Assert.Equal("Bolli", form.Lbl_Bolli.Text)
             Assert.Equal("€ 14,62", form.Spese_Bolli.Text)
             Assert.Equal("", form.ContributoDlr_Riep.Text)
+            ' 24 months re-price all of it: 722,43 a month, Perfetto and stamp duty of that duration.
+            form.TabControl1.SelectedIndex = 1
+            form.Elenco_Durate.SelectedIndex = form.Elenco_Durate.FindStringExact("24 Mesi")
+            form.TabControl1.SelectedIndex = 2
+            Assert.Equal("€ 9,80", form.Rata_Perfetto.Text)
+            Assert.Equal("€ 16,00", form.Spese_Bolli.Text)
+            Assert.Equal("€ 787,23", form.Rata_Totale_Riep.Text)
         End Using
     End Sub
 
