@@ -1,3 +1,5 @@
+using System;
+using System.IO;
 using it.priradex.pda.utils;
 using it.priradex.pda.Tordavik.StockUsato;
 using Xunit;
@@ -24,5 +26,10 @@ public class UtraDateCheckerTest
 		Assert.Null(Dbutil.GetConnection(StockUsatoApp.DbName));
 		Assert.False(MustImport("01/01/2099 00:00:00"));
 		Assert.NotNull(Dbutil.GetConnection(StockUsatoApp.DbName));
+		// The import keeps the file's time to the second; the same file, a fraction later, is not new.
+		Banco.Avvia(Banco.Utra, false, null);
+		Assert.NotEqual(0, File.GetCreationTime(Banco.Dati + "UTRA.TXT").Ticks % TimeSpan.TicksPerSecond);
+		Dbutil.getInstance().DisposeConnection(StockUsatoApp.DbName);
+		Assert.False(UtraDateChecker.mustImport(Banco.Dati + "UTRA.TXT"));
 	}
 }

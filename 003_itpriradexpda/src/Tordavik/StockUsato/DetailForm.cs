@@ -177,6 +177,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.tabDettaglio.Controls.Add(this.tabEconomici);
             this.tabDettaglio.Controls.Add(this.tabDate);
             this.tabDettaglio.Controls.Add(this.tabNote);
+            this.tabDettaglio.Alignment = System.Windows.Forms.TabAlignment.Bottom;
             this.tabDettaglio.SelectedIndex = 0;
             this.tabDettaglio.Size = new System.Drawing.Size(240, 272);
             // 
@@ -211,7 +212,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.labelInfocar.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.703297F, System.Drawing.FontStyle.Bold);
             this.labelInfocar.ForeColor = System.Drawing.Color.Navy;
             this.labelInfocar.Location = new System.Drawing.Point(8, 40);
-            this.labelInfocar.Size = new System.Drawing.Size(88, 13);
+            this.labelInfocar.Size = new System.Drawing.Size(88, 14);
             this.labelInfocar.Text = "Codice Infocar";
             // 
             // txtMarca
@@ -225,14 +226,14 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label1.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label1.Location = new System.Drawing.Point(8, 84);
-            this.label1.Size = new System.Drawing.Size(100, 13);
+            this.label1.Size = new System.Drawing.Size(100, 14);
             this.label1.Text = "Marca";
             // 
             // label2
             // 
             this.label2.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label2.Location = new System.Drawing.Point(8, 127);
-            this.label2.Size = new System.Drawing.Size(100, 13);
+            this.label2.Size = new System.Drawing.Size(100, 14);
             this.label2.Text = "Modello";
             // 
             // txtModello
@@ -254,7 +255,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label3.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label3.Location = new System.Drawing.Point(8, 172);
-            this.label3.Size = new System.Drawing.Size(100, 13);
+            this.label3.Size = new System.Drawing.Size(100, 14);
             this.label3.Text = "Allestimento";
             // 
             // txtImmatricolazione
@@ -269,7 +270,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label4.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label4.Location = new System.Drawing.Point(120, 40);
-            this.label4.Size = new System.Drawing.Size(149, 13);
+            this.label4.Size = new System.Drawing.Size(149, 14);
             this.label4.Text = "Periodo Immatric.";
             // 
             // tabStato
@@ -309,7 +310,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.label7.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular);
             this.label7.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label7.Location = new System.Drawing.Point(8, 40);
-            this.label7.Size = new System.Drawing.Size(63, 13);
+            this.label7.Size = new System.Drawing.Size(63, 14);
             this.label7.Text = "Targa";
             // 
             // txtColore
@@ -323,7 +324,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label8.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label8.Location = new System.Drawing.Point(8, 84);
-            this.label8.Size = new System.Drawing.Size(100, 13);
+            this.label8.Size = new System.Drawing.Size(100, 14);
             this.label8.Text = "Colore";
             // 
             // txtChilometri
@@ -337,7 +338,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label9.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label9.Location = new System.Drawing.Point(122, 40);
-            this.label9.Size = new System.Drawing.Size(110, 13);
+            this.label9.Size = new System.Drawing.Size(110, 14);
             this.label9.Text = "Chilometri percorsi";
             // 
             // txtFatturabile
@@ -351,7 +352,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label11.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label11.Location = new System.Drawing.Point(128, 190);
-            this.label11.Size = new System.Drawing.Size(72, 13);
+            this.label11.Size = new System.Drawing.Size(72, 14);
             this.label11.Text = "Fatturabile";
             // 
             // txtGaranziaScritta
@@ -365,14 +366,14 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label12.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label12.Location = new System.Drawing.Point(8, 190);
-            this.label12.Size = new System.Drawing.Size(80, 13);
+            this.label12.Size = new System.Drawing.Size(80, 14);
             this.label12.Text = "Garanzia";
             // 
             // label13
             // 
             this.label13.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label13.Location = new System.Drawing.Point(8, 127);
-            this.label13.Size = new System.Drawing.Size(114, 13);
+            this.label13.Size = new System.Drawing.Size(114, 14);
             this.label13.Text = "Funzionario";
             // 
             // tabEconomici
@@ -416,7 +417,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.label14.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.703297F, System.Drawing.FontStyle.Regular);
             this.label14.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label14.Location = new System.Drawing.Point(8, 112);
-            this.label14.Size = new System.Drawing.Size(216, 13);
+            this.label14.Size = new System.Drawing.Size(216, 14);
             this.label14.Text = "Carrozzeria";
             // 
             // txtMeccanica
@@ -440,7 +441,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.label16.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.703297F, System.Drawing.FontStyle.Regular);
             this.label16.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label16.Location = new System.Drawing.Point(8, 160);
-            this.label16.Size = new System.Drawing.Size(216, 13);
+            this.label16.Size = new System.Drawing.Size(216, 14);
             this.label16.Text = "Interni";
             // 
             // txtPneumatici
@@ -502,7 +503,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.label17.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.703297F, System.Drawing.FontStyle.Regular);
             this.label17.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label17.Location = new System.Drawing.Point(8, 185);
-            this.label17.Size = new System.Drawing.Size(216, 13);
+            this.label17.Size = new System.Drawing.Size(216, 14);
             this.label17.Text = "Pneumatici";
             // 
             // label15
@@ -510,7 +511,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             this.label15.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.703297F, System.Drawing.FontStyle.Regular);
             this.label15.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label15.Location = new System.Drawing.Point(8, 137);
-            this.label15.Size = new System.Drawing.Size(216, 13);
+            this.label15.Size = new System.Drawing.Size(216, 14);
             this.label15.Text = "Meccanica";
             // 
             // tabDate
@@ -563,7 +564,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
             // 
             this.label5.Font = new System.Drawing.Font("Microsoft Sans Serif", 8.703297F, System.Drawing.FontStyle.Regular);
             this.label5.Location = new System.Drawing.Point(8, 40);
-            this.label5.Size = new System.Drawing.Size(32, 13);
+            this.label5.Size = new System.Drawing.Size(32, 14);
             this.label5.Text = "Note: ";
             // 
             // txtNote

@@ -83,6 +83,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
 			// 
 			// cmbMarca
 			// 
+			this.cmbMarca.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
 			this.cmbMarca.Location = new System.Drawing.Point(5, 78);
 			this.cmbMarca.Size = new System.Drawing.Size(230, 22);
 			this.cmbMarca.SelectedIndexChanged += new System.EventHandler(this.cmbMarca_SelectedIndexChanged);
@@ -96,6 +97,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
 			// 
 			// cmbModello
 			// 
+			this.cmbModello.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
 			this.cmbModello.Location = new System.Drawing.Point(5, 120);
 			this.cmbModello.Size = new System.Drawing.Size(230, 22);
 			this.cmbModello.SelectedIndexChanged += new System.EventHandler(this.cmbModello_SelectedIndexChanged);
@@ -109,6 +111,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
 			// 
 			// cmbAllestimento
 			// 
+			this.cmbAllestimento.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
 			this.cmbAllestimento.Location = new System.Drawing.Point(5, 162);
 			this.cmbAllestimento.Size = new System.Drawing.Size(230, 22);
 			this.cmbAllestimento.SelectedIndexChanged += new System.EventHandler(this.cmbAllestimento_SelectedIndexChanged);

@@ -33,8 +33,8 @@ namespace it.priradex.pda.Tordavik.StockUsato
 			{
 				return true;
 			}
-			//il file di import e' piu' recente
-			if (newdate.CompareTo(olddate) > 0)
+			//il file di import e' piu' recente, al secondo: la data salvata non ne ha le frazioni
+			if (newdate.CompareTo(olddate.AddSeconds(1)) >= 0)
 			{
 				utils.Dbutil.getInstance().DisposeConnection(StockUsatoApp.DbName);
 				
