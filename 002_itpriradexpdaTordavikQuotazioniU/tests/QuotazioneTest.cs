@@ -55,6 +55,9 @@ public class QuotazioneTest
 			Finestre.Scrivi(Finestre.Campo<TextBox>(form, "txtKm"), "17500");
 			// 5.500 km over: 5 thousands at 0,4 % of 8.500; costs 500.
 			Assert.Equal(new[] { "8.500", "-0.170", "500", "7.830", "8.330", "[200301000001] FIAT PUNTO   1.2 5 PORTE PUNTO 1.2 Active (01/03> )" }, Avanti(form));
+			// Another category leaves no old choice behind.
+			Finestre.Campo<ComboBox>(form, "cmbCategoria").SelectedIndex = 2;
+			Assert.Equal(new[] { "", "", "", "" }, new[] { "cmbMarca", "cmbModello", "cmbAll", "cmbAnnoImm" }.Select(c => Finestre.Campo<ComboBox>(form, c).Text));
 		}
 	}
 
