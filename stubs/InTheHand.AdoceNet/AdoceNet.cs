@@ -1,8 +1,8 @@
 // Stand-in for InTheHand.AdoceNet, the ADOCE library over Pocket Access .cdb files, which no
 // package serves. A .cdb here is a SQLite file; the work is handed to Mono.Data.Sqlite. Only the
 // members that the three programs call are here. The given SQL is Access's dialect: #dd/MM/yyyy#
-// date literals become 'yyyy-MM-dd' text, a column named DEFAULT is quoted, and a Yes/No flag,
-// which Access stores as -1 for true, is compared with "= True" or "= False".
+// date literals become 'yyyy-MM-dd' text, a column named DEFAULT is quoted, and "= True" matches
+// a Yes/No flag that holds -1 for true, as Access stores it ("= False" is SQLite's 0 already).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -74,13 +74,11 @@ namespace InTheHand.AdoceNet
 		private static readonly Regex AccessDate = new Regex(@"#(\d{1,2})/(\d{1,2})/(\d{4})#");
 		private static readonly Regex DefaultColumn = new Regex(@"(?<![\w""])DEFAULT(?![\w""])", RegexOptions.IgnoreCase);
 		private static readonly Regex FlagTrue = new Regex(@"=\s*True\b", RegexOptions.IgnoreCase);
-		private static readonly Regex FlagFalse = new Regex(@"=\s*False\b", RegexOptions.IgnoreCase);
 
 		private static string AccessToSqlite(string sql)
 		{
 			sql = AccessDate.Replace(sql, m => "'" + m.Groups[3].Value + "-" + m.Groups[2].Value.PadLeft(2, '0') + "-" + m.Groups[1].Value.PadLeft(2, '0') + "'");
 			sql = FlagTrue.Replace(sql, "<> 0");
-			sql = FlagFalse.Replace(sql, "= 0");
 			return DefaultColumn.Replace(sql, "\"DEFAULT\"");
 		}
 	}
