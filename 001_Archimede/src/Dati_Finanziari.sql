@@ -1,6 +1,6 @@
 -- Schema of Dati_Finanziari.cdb: the tables and columns that frmCalcoli's SQL reads.
 -- Flags are BOOLEAN (-1 true, 0 false, as in Access), dates are TEXT as yyyy-MM-dd, amounts and
--- rates REAL.
+-- rates REAL, month lists (LISTA_NUM_MESI, ELENCO_MESI) TEXT with the months separated by commas.
 CREATE TABLE SETUP_DLR (LIMITE_1 REAL, LIMITE_2 REAL, TAEG_MAX_1 REAL, TAEG_MAX_2 REAL, TAEG_MAX_3 REAL);
 CREATE TABLE MARCHE (COD_MARCA INTEGER, MARCA TEXT);
 CREATE TABLE DLR_CONF (COD_DLR INTEGER, COD_DLR_FCE TEXT, RG_DLR TEXT, PROV_DLR TEXT, COD_MARCA INTEGER, COD_FINANZIARIA INTEGER);

@@ -50,6 +50,15 @@ Module Modulo_Funzioni
 
     End Function
 
+    ''' <summary>
+    ''' The SQL condition that a list of months separated by commas, as "24,36,48", holds Mesi as
+    ''' one of its items, so that 6 does not match 36.
+    ''' </summary>
+    Public Function ListaContieneMesi(ByVal Campo As String, ByVal Mesi As Long) As String
+        Return "(" & Campo & " = '" & Mesi & "' OR " & Campo & " Like '" & Mesi & ",%' OR " & _
+               Campo & " Like '%," & Mesi & "' OR " & Campo & " Like '%," & Mesi & ",%')"
+    End Function
+
     Public Function Arrotonda(ByVal Numero As Decimal, ByVal Num_Dec As Byte) As Double
         ' Rounds by formatting and parsing back, so the result depends on the current culture's
         ' number format.

@@ -80,6 +80,7 @@ Partial Public Class frmCalcoli
         Catch ex As Win32Exception
             System.Windows.Forms.MessageBox.Show(ex.Message)
             Application.Exit()
+            Exit Sub
         End Try
         xConn.Open(BaseDati)
 
@@ -508,8 +509,8 @@ Partial Public Class frmCalcoli
                     sQuery = sQuery & " AND DATI_PIANI.TIPO_4 = True"
             End Select
             ' Only plans whose validity window contains today are listed.
-            sQuery = sQuery & " AND DATI_PIANI.VALIDO_DAL <= #" & Format(Now(), "dd/MM/yyyy") & "#"
-            sQuery = sQuery & " AND DATI_PIANI.FINO_AL >= #" & Format(Now(), "dd/MM/yyyy") & "#"
+            sQuery = sQuery & " AND DATI_PIANI.VALIDO_DAL <= #" & Format(Now(), "MM/dd/yyyy") & "#"
+            sQuery = sQuery & " AND DATI_PIANI.FINO_AL >= #" & Format(Now(), "MM/dd/yyyy") & "#"
             ' QUALI_VEICOLI 1 matches in both cases. 2 is added for non-commercial car lines and 3
             ' for commercial ones.
             If CarLineComm = False Then

@@ -168,9 +168,8 @@ Partial Public Class frmCalcoli
         sQuery = sQuery & " WHERE SERVIZI_ZONE_GRUPPI_TASSI.COD_GRUPPO = " & CodGruppo
         sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_SERVIZIO = " & CodServizio
         sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_FINANZIARIA = " & CodFin
-        ' Durata must already hold the chosen duration. The match is a text substring test against
-        ' the LISTA_NUM_MESI list, not a numeric comparison.
-        sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.LISTA_NUM_MESI Like '%" & Durata & "%'"
+        ' Durata must already hold the chosen duration, one of the months in LISTA_NUM_MESI.
+        sQuery = sQuery & " AND " & ListaContieneMesi("SERVIZI_ZONE_GRUPPI_TASSI.LISTA_NUM_MESI", Durata)
         If DipendeDaFascia = True Then
             sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.IMPORTO_DA <= " & Convert_Save(Confronto)
             sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.IMPORTO_AL >= " & Convert_Save(Confronto)
@@ -242,7 +241,7 @@ Partial Public Class frmCalcoli
         sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_ZONA = " & CodZona
         sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_SERVIZIO = " & CodServizio
         sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_FINANZIARIA = " & CodFin
-        sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.LISTA_NUM_MESI Like '%" & Durata & "%'"
+        sQuery = sQuery & " AND " & ListaContieneMesi("SERVIZI_ZONE_GRUPPI_TASSI.LISTA_NUM_MESI", Durata)
         If DipendeDaFascia = True Then
             sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.IMPORTO_DA <= " & Convert_Save(Confronto)
             sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.IMPORTO_AL >= " & Convert_Save(Confronto)

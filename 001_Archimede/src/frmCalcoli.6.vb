@@ -55,7 +55,7 @@ Partial Public Class frmCalcoli
             sQuery = "SELECT * FROM BALLOON_LEASING"
             sQuery = sQuery & " WHERE TIPO_PIANO = " & CodTipoPiano
             sQuery = sQuery & " AND COD_PIANO = " & CodPiano
-            sQuery = sQuery & " AND ELENCO_MESI Like '%" & Durata & "%'"
+            sQuery = sQuery & " AND " & ListaContieneMesi("ELENCO_MESI", Durata)
 
             Dim rsBalloon As New Recordset
             rsBalloon.Open(sQuery, xConn, 1, CommandType.Text)
@@ -89,6 +89,7 @@ Partial Public Class frmCalcoli
             rsBalloon.Close()
             rsBalloon.Dispose()
         Else
+            ListaBalloon = New System.Collections.ArrayList
             ListaBalloon.Add(New ArrayCombo("ND", "0"))
             Tan.Text = 0
             DesTasso = ""
@@ -638,7 +639,7 @@ Partial Public Class frmCalcoli
                             xAdd = True
                         Else
                             'Controllo se è già presente o meno
-                            If InStr(Ser, rsServizi.Fields("COD_GRUPPO").ToString, CompareMethod.Text) > 0 Then
+                            If InStr("|" & Ser, "|" & rsServizi.Fields("COD_GRUPPO").ToString & "|", CompareMethod.Text) > 0 Then
                                 xAdd = False
                             Else
                                 xAdd = True

@@ -350,14 +350,14 @@ Partial Public Class frmCalcoli
         sQuery = sQuery & " AND " & sNomeTab & ".COD_FINANZIARIA = " & LocCodFin
         sQuery = sQuery & " AND " & sNomeTab & ".COD_SERVIZIO = " & LocCodServizio
         sQuery = sQuery & " AND " & sNomeTab & ".COD_FINANZIARIA = " & LocCodFin
-        sQuery = sQuery & " AND " & sNomeTab & ".FINO_AL >= #" & Format(Now, "dd/MM/yyyy") & "#"
+        sQuery = sQuery & " AND " & sNomeTab & ".FINO_AL >= #" & Format(Now, "MM/dd/yyyy") & "#"
 
         If locDipendeDaMesi = True Then
             sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_SERVIZIO = " & LocCodServizio
             sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.COD_FINANZIARIA = " & LocCodFin
-            ' The duration is matched as text inside LISTA_NUM_MESI; for example 36 matches a list
-            ' holding 24, 36 and 48.
-            sQuery = sQuery & " AND SERVIZI_ZONE_GRUPPI_TASSI.LISTA_NUM_MESI Like '%" & locDurata & "%'"
+            ' The duration must be one of the months in LISTA_NUM_MESI; for example 36 matches a list
+            ' holding 24, 36 and 48, and 6 does not.
+            sQuery = sQuery & " AND " & ListaContieneMesi("SERVIZI_ZONE_GRUPPI_TASSI.LISTA_NUM_MESI", locDurata)
         End If
 
         'Visibilità per Tipo di Veicolo (Nuovo - Giovani - Usato)
@@ -394,7 +394,7 @@ Partial Public Class frmCalcoli
             Importo_Vfg.Text = Format(0, WelratixMaschera)
 
         Else
-            If cValoreDaFinanziare > 0 Or Not ErroreTotFin Then
+            If cValoreDaFinanziare > 0 And Not ErroreTotFin Then
 
                 ' If the rate text is not numeric, the totals on screen keep their previous
                 ' values, but the APR field is still refreshed.
@@ -537,14 +537,14 @@ Partial Public Class frmCalcoli
         ' the total is 15300, and with PercVfg 30 the balloon is 4590.
         cValoreDaFinanziare = cValoreVettura - cAnticipo
 
-        If cValoreDaFinanziare <> 0 Then
+        If cValoreDaFinanziare > 0 Then
             cTotaleDaFinanziare = cValoreDaFinanziare + SpeseDossier
         End If
         If cTotaleDaFinanziare <> 0 Then
             cImportoVfg = Arrotonda(((ToSingle(cTotaleDaFinanziare)) * PercVfg) / 100, 2)
         End If
 
-        If cValoreDaFinanziare <> 0 Then
+        If cValoreDaFinanziare > 0 Then
 
             TotxBolli = cValoreDaFinanziare + SpeseDossier
             ' Stamp duty is a percentage of the amount plus fees, rounded to 2 decimals, plus the

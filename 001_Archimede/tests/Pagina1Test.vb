@@ -7,7 +7,7 @@ Public Class Pagina1Test
             Assert.Equal("MI", form.Elenco_Provincie.Text)
             ' Commercial lines come last; FIESTA's plans are those valid today, DEFAULT preselected.
             Assert.Equal("FIESTA, FOCUS, TRANSIT", Voci(form.Elenco_Car_Line))
-            Assert.Equal("Standard, Promo, Vetture", Voci(form.Elenco_Piani))
+            Assert.Equal("Standard, Promo, Vetture, Settimana", Voci(form.Elenco_Piani))
             Assert.Equal("Promo", form.Elenco_Piani.Text)
             Assert.Equal("Bollettino, RID", Voci(form.Elenco_Tipi_Pagamento))
         End Using

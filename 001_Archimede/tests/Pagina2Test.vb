@@ -35,7 +35,8 @@ Public Class Pagina2Test
             Pagina2(form, "Standard", "20000")
             ' Maintenance by months and zone: the dealer's province TO is zone 9 for group 6.
             form.Elenco_Manutenzione.SelectedIndex = 1
-            ' Insurance by months and amount band: a 20.000 car falls in the band above 15.000.
+            ' Insurance by amount band: a 20.000 car falls in the band above 15.000. Group 8 follows 18.
+            Assert.Equal("Non Scelta, Furto Incendio, Protezione Credito", Voci(form.Elenco_Assicurazione))
             form.Elenco_Assicurazione.SelectedIndex = 1
             form.TabControl1.SelectedIndex = 2
             Assert.Equal("€ 495,88", form.Rata_Mensile.Text)
@@ -47,13 +48,14 @@ Public Class Pagina2Test
             Assert.Equal("Bolli", form.Lbl_Bolli.Text)
             Assert.Equal("€ 14,62", form.Spese_Bolli.Text)
             Assert.Equal("", form.ContributoDlr_Riep.Text)
-            ' 24 months re-price all of it: 722,43 a month, Perfetto and stamp duty of that duration.
+            ' 12 months re-price all of it: 1.402,88 a month, and the rows of 12 months, not of 120.
             form.TabControl1.SelectedIndex = 1
-            form.Elenco_Durate.SelectedIndex = form.Elenco_Durate.FindStringExact("24 Mesi")
+            form.Elenco_Durate.SelectedIndex = form.Elenco_Durate.FindStringExact("12 Mesi")
             form.TabControl1.SelectedIndex = 2
             Assert.Equal("€ 9,80", form.Rata_Perfetto.Text)
+            Assert.Equal("€ 25,00", form.Rata_Manutenzione.Text)
             Assert.Equal("€ 16,00", form.Spese_Bolli.Text)
-            Assert.Equal("€ 787,23", form.Rata_Totale_Riep.Text)
+            Assert.Equal("€ 1.467,68", form.Rata_Totale_Riep.Text)
         End Using
     End Sub
 
@@ -67,6 +69,11 @@ Public Class Pagina2Test
             Assert.Equal("25,00 %", form.Elenco_Balloon.Text)
             ' 10 % down payment: 18.000 + 250 of fees; the balloon is 25 % of 18.250.
             Assert.Equal("€ 4.562,50", form.Importo_Vfg.Text)
+            ' A plan with no rate row: only "ND" in the balloon list.
+            form.TabControl1.SelectedIndex = 0
+            form.Elenco_Tipi_Piano.SelectedIndex = 0
+            Pagina2(form, "Vetture", "20000")
+            Assert.Equal("ND", Voci(form.Elenco_Balloon))
         End Using
     End Sub
 

@@ -1,8 +1,9 @@
 // Stand-in for InTheHand.AdoceNet, the ADOCE library over Pocket Access .cdb files, which no
 // package serves. A .cdb here is a SQLite file; the work is handed to Mono.Data.Sqlite. Only the
-// members that the three programs call are here. The given SQL is Access's dialect: #dd/MM/yyyy#
-// date literals become 'yyyy-MM-dd' text, a column named DEFAULT is quoted, and "= True" matches
-// a Yes/No flag that holds -1 for true, as Access stores it ("= False" is SQLite's 0 already).
+// members that the three programs call are here. The given SQL is Access's dialect: #MM/dd/yyyy#
+// date literals, month first as Access reads them, become 'yyyy-MM-dd' text, a column named
+// DEFAULT is quoted, and "= True" matches a Yes/No flag that holds -1 for true, as Access stores
+// it ("= False" is SQLite's 0 already).
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -77,7 +78,7 @@ namespace InTheHand.AdoceNet
 
 		private static string AccessToSqlite(string sql)
 		{
-			sql = AccessDate.Replace(sql, m => "'" + m.Groups[3].Value + "-" + m.Groups[2].Value.PadLeft(2, '0') + "-" + m.Groups[1].Value.PadLeft(2, '0') + "'");
+			sql = AccessDate.Replace(sql, m => "'" + m.Groups[3].Value + "-" + m.Groups[1].Value.PadLeft(2, '0') + "-" + m.Groups[2].Value.PadLeft(2, '0') + "'");
 			sql = FlagTrue.Replace(sql, "<> 0");
 			return DefaultColumn.Replace(sql, "\"DEFAULT\"");
 		}
