@@ -156,15 +156,16 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 
         private void salvaFile(string absolutfilename)
         {
-            StreamWriter sw = new StreamWriter(absolutfilename);
-            sw.WriteLine(QuotazioniUsatoApp.PRINT_HEADER);
-            sw.WriteLine(valutazione.PrintInfo);
-            // Notes are written only when the user changed them: an empty box or text still
-            // containing DEFAULT_NOTE is left out of the file.
-            if (tbNote.Text.Length > 0 && tbNote.Text.IndexOf(QuotazioniUsatoApp.DEFAULT_NOTE) == -1)
-                sw.WriteLine("NOTE: " + tbNote.Text);
-            sw.WriteLine(QuotazioniUsatoApp.PRINT_FOOTER);
-            sw.Close();
+            using (StreamWriter sw = new StreamWriter(absolutfilename))
+            {
+                sw.WriteLine(QuotazioniUsatoApp.PRINT_HEADER);
+                sw.WriteLine(valutazione.PrintInfo);
+                // Notes are written only when the user changed them: an empty box or text still
+                // containing DEFAULT_NOTE is left out of the file.
+                if (tbNote.Text.Length > 0 && tbNote.Text.IndexOf(QuotazioniUsatoApp.DEFAULT_NOTE) == -1)
+                    sw.WriteLine("NOTE: " + tbNote.Text);
+                sw.WriteLine(QuotazioniUsatoApp.PRINT_FOOTER);
+            }
             MessageBox.Show("Salvataggio eseguito correttamente");
             // Closes the form after a successful save, the same way the Annulla button does.
             this.btnBack_Click(null, null);

@@ -524,12 +524,14 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 				else
 				{
 					// The theoretical km must already have been set by choosing the period, since
-					// the adjustment compares real km with it.
-					valut.KmReali = int.Parse(txtKm.Text.Trim());
+					// the adjustment compares real km with it. An empty box counts as 0 km, as
+					// leaving it does.
+					valut.KmReali = txtKm.Text.Trim().Length == 0 ? 0 : int.Parse(txtKm.Text.Trim());
 					valut.IncidenzaKm = Quotazione4R.calcolaIncidenzaKm(valut.KmReali,valut.KmTeorici,valut.Quotazione);
 				}
 				quotazioneForm = new QuotazioneForm(valut);
 				quotazioneForm.ShowDialog();
+				quotazioneForm.Dispose();
 			}
 			else
 				MessageBox.Show("Dati per il calcolo incompleti o errati","Attenzione",MessageBoxButtons.OK,MessageBoxIcon.Hand,MessageBoxDefaultButton.Button1);

@@ -64,7 +64,8 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 		public double findCoefficiente(int _anni, int _kw, char _alimentazione)
 		{
 			// Each column is a kW band, upper bound inclusive. A petrol car ('B') of 80 kW gets
-			// column 2 (≤90). Any other fuel code uses the diesel bounds.
+			// column 2 (≤90). Any other fuel code uses the diesel bounds. Each row is a year of age,
+			// and a car older than the last row takes that row.
 			int col = findColumn(_alimentazione, _kw);
 			int row = findRow(_anni);
 			return coefficienti[row,col];
@@ -92,12 +93,12 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 		}
 		private int findRow(int anni)
 		{
-			for (int k=2; k<10; k++)
+			for (int k=2; k<coefficienti.GetLength(0); k++)
 			{
 				if (anni<=k)
 					return k;
 			}
-			return -1;
+			return coefficienti.GetLength(0)-1;
 		}
 		private bool isBenzina(char ali)
 		{

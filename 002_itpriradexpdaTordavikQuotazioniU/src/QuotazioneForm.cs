@@ -209,7 +209,8 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 		}
 		private void btnSalva_Click(object sender, System.EventArgs e)
 		{
-			new DettaglioForm(valut).ShowDialog();
+			using (DettaglioForm dettaglio = new DettaglioForm(valut))
+				dettaglio.ShowDialog();
 		}
 		/// <summary>
 		/// Wired to Click. enableSpese stores the flag in valut before calcolaTotale reads it.

@@ -1,5 +1,6 @@
--- Rows for the tests: two brands, models with triple-spaced names, trims of both categories,
--- twelve periods, five km-coefficient rows, quotes with some periods at 0, the export date.
+-- Rows for the tests: two brands, models with triple-spaced names, trims of both categories (the
+-- JTD with no used-car data), twelve periods, five km-coefficient rows, quotes with some periods
+-- at 0, the export date.
 INSERT INTO pkt_MARCHE VALUES (1, 'FIAT', '1', '1');
 INSERT INTO pkt_MARCHE VALUES (2, 'IVECO', '0', '1');
 INSERT INTO pkt_MODELLI VALUES (10, 1, 'PUNTO   1.2 5 PORTE', '1', '0');
@@ -10,7 +11,6 @@ INSERT INTO pkt_ALLESTIMENTI VALUES ('000002200305', 10, 'PUNTO 1.9 JTD', 'A', '
 INSERT INTO pkt_ALLESTIMENTI VALUES ('000003200401', 11, 'DOBLO'' CARGO 1.9', 'V', '200401', '');
 INSERT INTO pkt_ALLESTIMENTI VALUES ('000004200402', 20, 'DAILY 35C12', 'V', '200402', '');
 INSERT INTO pkt_DATI_USATO VALUES ('000001200301', 15000, 500);
-INSERT INTO pkt_DATI_USATO VALUES ('000002200305', 20000, 600);
 INSERT INTO pkt_DATI_USATO VALUES ('000003200401', 25000, 700);
 INSERT INTO pkt_DATI_USATO VALUES ('000004200402', 30000, 800);
 INSERT INTO pkt_LISTINO_USATO VALUES ('000001200301', 9000, 8500, 0, 7500, 7000, 6500, 6000, 0, 0, 0, 0);

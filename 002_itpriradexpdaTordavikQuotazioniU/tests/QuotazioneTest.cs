@@ -89,6 +89,11 @@ public class QuotazioneTest
 		{
 			form.Show();
 			Scegli(form, "cmbMarca", "FIAT");
+			// No used-car data for the JTD: the km box stays empty, and Avanti quotes it at 0 km.
+			Scegli(form, "cmbModello", "PUNTO");
+			Scegli(form, "cmbAll", "PUNTO 1.9 JTD (05/03>12/05)");
+			Scegli(form, "cmbAnnoImm", "2020");
+			Assert.Equal(new[] { "8.000", "0" }, Avanti(form).Take(2));
 			Finestre.Scrivi(Finestre.Campo<TextBox>(form, "txtKm"), "12a");
 			Finestre.Campo<Button>(form, "btnCalcola").PerformClick();
 		}

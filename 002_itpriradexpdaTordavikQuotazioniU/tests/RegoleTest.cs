@@ -16,6 +16,9 @@ public class RegoleTest
 		Quotazione4R.caricaPeriodi();
 		Assert.Equal(12000, Quotazione4R.KmTeoriciTotaliSemplificato(15000, "1/2025"));
 		Assert.Throws<Exception>(() => Quotazione4R.KmTeoriciTotaliSemplificato(15000, "1999"));
+		// A car older than the km coefficients' last row takes that row: 80 kW petrol, column ≤90.
+		Quotazione4R.caricaCoefficienti();
+		Assert.Equal(5.3, new Quotazione4R().findCoefficiente(6, 80, 'B'));
 	}
 
 	[Fact]
