@@ -151,7 +151,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
                         salvaFile(dir + filename);
                 }
             }
-
+            input.Dispose();
         }
 
         private void salvaFile(string absolutfilename)

@@ -36,6 +36,7 @@ public class RegoleTest
 		Assert.Equal("   12000", TextUtil.testoADestra("0012000").Substring(7));
 		Assert.Equal(15, TextUtil.testoADestra("12000").Length);
 		Assert.Equal("0", TextUtil.togliZeri("000"));
+		Assert.Equal("0,50", TextUtil.objectADestra(0.5).Trim());
 		Assert.Equal("1.234,00", TextUtil.euroFormat("1.234"));
 		Assert.Equal("12.345,50", TextUtil.euroFormat("12345,5"));
 		Assert.Equal("0,00", TextUtil.euroFormat(""));

@@ -40,10 +40,9 @@ namespace it.priradex.pda.utils
 
 		public void saveSettings()
 		{
-			StreamWriter sw = new StreamWriter(fileName);
-			foreach (string key in keys)
-				sw.WriteLine(key + "=" + values[key]);
-			sw.Close();
+			using (StreamWriter sw = new StreamWriter(fileName))
+				foreach (string key in keys)
+					sw.WriteLine(key + "=" + values[key]);
 		}
 	}
 }

@@ -70,7 +70,7 @@ namespace it.priradex.pda.utils {
 
 		public static void fullScreen(Form thisform)
 		{
-			IntPtr hwndRequester = GetCapture();
+			IntPtr hwndRequester = thisform.Handle;
 			SHFullScreen(hwndRequester, SHFS_HIDESTARTICON | SHFS_HIDETASKBAR);
 			thisform.WindowState = FormWindowState.Maximized;
 			thisform.ControlBox = false;

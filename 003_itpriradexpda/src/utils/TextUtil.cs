@@ -61,6 +61,9 @@ namespace it.priradex.pda.utils
 			{
 				if (zerostring.IndexOfAny(numbers) == -1)
 					return "0";
+				// An amount below one keeps the zero before its decimal comma: "0.000,50" is "0,50".
+				if (zerostring.IndexOf(',') != -1 && zerostring.IndexOf(',') < zerostring.IndexOfAny(numbers))
+					return zerostring.Remove(0, zerostring.IndexOf(',') - 1);
 				return zerostring.Remove(0, zerostring.IndexOfAny(numbers));
 			}
 			return zerostring;

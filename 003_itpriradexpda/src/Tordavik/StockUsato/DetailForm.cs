@@ -36,9 +36,10 @@ namespace it.priradex.pda.Tordavik.StockUsato
         #region Dispose
         protected override void Dispose(bool disposing)
         {
-            if (_rs != null && _rs.State == 1)
+            if (_rs != null)
             {
-                _rs.Close();
+                if (_rs.State == 1)
+                    _rs.Close();
                 _rs.Dispose();
             }
             if (formEquip != null)

@@ -124,22 +124,23 @@ namespace it.priradex.pda.Tordavik.StockUsato
 		{
 			marche = new ArrayList();
 			modelli = new ArrayList();
-			StreamReader sr = new StreamReader(utrafilename);
-			while(sr.Peek() > 0)
+			using (StreamReader sr = new StreamReader(utrafilename))
 			{
-				string tmp = sr.ReadLine();
-				while(!tmp.Equals("") && checkPipesCount(tmp))
+				while(sr.Peek() > 0)
 				{
-					string next = sr.ReadLine();
-					if (next == null)
-						break;
-					tmp+= next;
-				}
+					string tmp = sr.ReadLine();
+					while(!tmp.Equals("") && checkPipesCount(tmp))
+					{
+						string next = sr.ReadLine();
+						if (next == null)
+							break;
+						tmp+= next;
+					}
 				
-				if (!tmp.Equals(""))
-					importRow(tmp);
+					if (!tmp.Equals(""))
+						importRow(tmp);
+				}
 			}
-			sr.Close();
 
 			setDataAggiornamento();
 			return true;
