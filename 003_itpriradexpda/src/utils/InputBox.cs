@@ -12,7 +12,6 @@ namespace it.priradex.pda.utils
 		private TextBox txtInput;
 		private Button btnOk;
 		private Button btnAnnulla;
-		private DialogResult pressed = DialogResult.Cancel;
 
 		public InputBox(string title, string prompt, string defaultText)
 		{
@@ -43,7 +42,7 @@ namespace it.priradex.pda.utils
 
 		public DialogResult Pressed
 		{
-			get { return pressed; }
+			get { return DialogResult; }
 		}
 
 		public string InputText
@@ -53,14 +52,12 @@ namespace it.priradex.pda.utils
 
 		private void btnOk_Click(object sender, System.EventArgs e)
 		{
-			pressed = DialogResult.OK;
-			Close();
+			DialogResult = DialogResult.OK;
 		}
 
 		private void btnAnnulla_Click(object sender, System.EventArgs e)
 		{
-			pressed = DialogResult.Cancel;
-			Close();
+			DialogResult = DialogResult.Cancel;
 		}
 	}
 }
