@@ -6,7 +6,6 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
   using System.Windows.Forms;
   using it.priradex.pda.utils;
   using it.priradex.pda.data;
-  using it.priradex.pda.Tordavik.QuotazioniUsato;
   using System.IO;
 
 	public class DettaglioForm : Form
@@ -17,7 +16,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
         private Label lblDescrizione;
         private System.Windows.Forms.MainMenu swInputPanel;
         private Button btnBack;
-        private Label lblCliente;
+        private Label lblVenditore;
         private TextBox txtVenditore;
         
 
@@ -55,7 +54,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
             this.tbNote = new System.Windows.Forms.TextBox();
             this.swInputPanel = new System.Windows.Forms.MainMenu();
             this.txtVenditore = new System.Windows.Forms.TextBox();
-            this.lblCliente = new System.Windows.Forms.Label();
+            this.lblVenditore = new System.Windows.Forms.Label();
             // btnOk
             this.btnOk.Location = new System.Drawing.Point(125, 265);
             this.btnOk.Size = new System.Drawing.Size(110, 32);
@@ -90,18 +89,18 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
             this.txtVenditore.ScrollBars = System.Windows.Forms.ScrollBars.Vertical;
             this.txtVenditore.Size = new System.Drawing.Size(227, 20);
             this.txtVenditore.Text = "";
-            this.txtVenditore.GotFocus += new System.EventHandler(this.txtCliente_GotFocus);
-            // lblCliente
-            this.lblCliente.Font = new System.Drawing.Font("Arial", 8.703297F, System.Drawing.FontStyle.Regular);
-            this.lblCliente.Location = new System.Drawing.Point(5, 37);
-            this.lblCliente.Size = new System.Drawing.Size(163, 19);
-            this.lblCliente.Text = "Funzionario/Concessionario";
+            this.txtVenditore.GotFocus += new System.EventHandler(this.txtVenditore_GotFocus);
+            // lblVenditore
+            this.lblVenditore.Font = new System.Drawing.Font("Arial", 8.703297F, System.Drawing.FontStyle.Regular);
+            this.lblVenditore.Location = new System.Drawing.Point(5, 37);
+            this.lblVenditore.Size = new System.Drawing.Size(163, 19);
+            this.lblVenditore.Text = "Funzionario/Concessionario";
             // DettaglioForm
             this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None;
             this.ClientSize = new System.Drawing.Size(240, 320);
             this.ControlBox = false;
             this.Controls.Add(this.txtVenditore);
-            this.Controls.Add(this.lblCliente);
+            this.Controls.Add(this.lblVenditore);
             this.Controls.Add(this.tbNote);
             this.Controls.Add(this.lblTitolo);
             this.Controls.Add(this.btnOk);
@@ -179,7 +178,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
             PInvoke.ShowAlphaNumericSip(); //Attiva la tastiera
         }
 
-        private void txtCliente_GotFocus(object sender, EventArgs e)
+        private void txtVenditore_GotFocus(object sender, EventArgs e)
         {
             PInvoke.ShowAlphaNumericSip(); //Attiva la tastiera
         }

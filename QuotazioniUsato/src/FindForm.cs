@@ -74,7 +74,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 			this.cmbAnnoImm.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
 			this.cmbAnnoImm.Location = new System.Drawing.Point(1, 219);
 			this.cmbAnnoImm.Size = new System.Drawing.Size(143, 22);
-			this.cmbAnnoImm.SelectedIndexChanged += new System.EventHandler(this.cmbAnni_SelectedIndexChanged);
+			this.cmbAnnoImm.SelectedIndexChanged += new System.EventHandler(this.cmbAnnoImm_SelectedIndexChanged);
 			this.txtKm.Font = new System.Drawing.Font("Arial", 8.703297F, System.Drawing.FontStyle.Regular);
 			this.txtKm.Location = new System.Drawing.Point(156, 219);
 			this.txtKm.Size = new System.Drawing.Size(80, 20);
@@ -162,7 +162,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 		{
 			InitializeComponent();
 			Cursor.Current = Cursors.Default;
-			conn = it.priradex.pda.utils.Dbutil.GetConnection(QuotazioniUsatoApp.DBNAME);
+			conn = Dbutil.GetConnection(QuotazioniUsatoApp.DBNAME);
 			// Coefficients and periods are loaded before the form's Load handler runs, because
 			// loadCmbAnno and the km calculations depend on them.
 			Quotazione4R.caricaCoefficienti();
@@ -221,12 +221,12 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 				_rs.Close();
 		}
 
-		private void CloseRecordset(InTheHand.AdoceNet.Recordset rs)
+		private void CloseRecordset(Recordset rs)
 		{
 			if(rs!=null)
 			{
 				// Closing is only valid on an open recordset. Dispose runs in either case.
-				if(rs.State==InTheHand.AdoceNet.ObjectState.adStateOpen)
+				if(rs.State==ObjectState.adStateOpen)
 					rs.Close();
 				rs.Dispose();
 			}
@@ -298,7 +298,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 				MessageBox.Show("L'allestimento selezionato ha una quotazione di valore nullo");
 			valut.CodiceInfocar = TextUtil.SwapCodiceInfocar(codInfocar);
 			valut.Allestimento = cmbAll.SelectedItem.ToString();
-			valut.FineProduzione = (string)rsAll.Fields["lFINPRO"].Value.ToString();
+			valut.FineProduzione = rsAll.Fields["lFINPRO"].Value.ToString();
 			// Only the first character of the category is kept. isVCommerciale tests this
 			// character.
 			valut.Categoria = rsAll.Fields["sCATEGO"].Value.ToString()[0];
@@ -477,7 +477,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 			cmbAnnoImm.Focus();
 		}
 
-		private void cmbAnni_SelectedIndexChanged(object sender, System.EventArgs e)
+		private void cmbAnnoImm_SelectedIndexChanged(object sender, System.EventArgs e)
 		{
 			txtKm.Text="";
 			// Commercial vehicles skip loading theoretical km here. Their running costs are loaded

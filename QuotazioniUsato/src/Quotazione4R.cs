@@ -30,7 +30,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 			Recordset rs = new Recordset();
 			rs.Open(QuotazioniUsatoApp.QRY_COEFFICIENTI, Dbutil.GetConnection(QuotazioniUsatoApp.DBNAME), LockType.adLockOptimistic);
 			for (; !rs.EOF; rs.MoveNext() )
-				addRowCoeff((int) rs.AbsolutePosition-1, rs.Fields);
+				addRowCoeff(rs.AbsolutePosition-1, rs.Fields);
 			rs.Close();
 			rs.Dispose();
 		}
@@ -59,7 +59,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 		// dfi id periodo
 		public static string getDescPeriodo(int key)
 		{
-			return periodi[(short) key].ToString();
+			return periodi[key].ToString();
 		}
 		public double findCoefficiente(int _anni, int _kw, char _alimentazione)
 		{
@@ -166,8 +166,7 @@ namespace it.priradex.pda.Tordavik.QuotazioniUsato
 		/// </summary>
 		public static int KmTeoriciTotaliSemplificato(int kmAnnui, string periodo)
 		{
-			int index = -1;
-			index = periodi.IndexOf(periodo);
+			int index = periodi.IndexOf(periodo);
 			if (index==-1)
 				throw new Exception("Descrizione periodo non prevista");
 			double ris = kmAnnui * PeriodoCoeffKm[index];
