@@ -24,7 +24,7 @@ namespace it.priradex.pda.utils {
 		[DllImport("coredll")]
 		static extern void ReleaseDC(IntPtr hWnd, IntPtr hDC);
 
-		[DllImport("Coredll.dll")]
+		[DllImport("coredll.dll")]
 		static extern Boolean SipSetCurrentIM(byte[] clsid);
 
 		[DllImport("coredll.dll")]
@@ -92,9 +92,9 @@ namespace it.priradex.pda.utils {
  
 			IntPtr dc = GetDC(sipHWND); 
 			int original = GetPixel(dc, 2, 2); 
-			int color = (int)(System.Drawing.SystemColors.Window.R 
+			int color = System.Drawing.SystemColors.Window.R 
 				| System.Drawing.SystemColors.Window.G << 8 
-				| System.Drawing.SystemColors.Window.B << 16); 
+				| System.Drawing.SystemColors.Window.B << 16; 
  
 			Microsoft.WindowsCE.Forms.Message msg; 
  

@@ -18,7 +18,7 @@ namespace it.priradex.pda.utils
             DirectoryInfo di = new DirectoryInfo("\\");
             foreach(FileSystemInfo dro in di.GetFileSystemInfos())
             {
-                if((((int)dro.Attributes & 272)==272)
+                if(((dro.Attributes & (FileAttributes.Directory | FileAttributes.Temporary)) == (FileAttributes.Directory | FileAttributes.Temporary))
                     && StoragePaths.Contains(dro.Name.ToLower()))
                     storagePath = "\\" + dro.Name;
             }

@@ -28,16 +28,14 @@ namespace it.priradex.pda.utils
 
 		public static string objectADestra(object obj)
 		{
-			string tmpstring;
 			try
 			{
-				tmpstring=testoADestra(Double.Parse(obj.ToString()).ToString("0,000.00"));
+				return testoADestra(Double.Parse(obj.ToString()).ToString("0,000.00"));
 			}
 			catch(Exception)
 			{
-				tmpstring=obj.ToString();
+				return obj.ToString();
 			}
-			return tmpstring;
 		}
 
 		public static string euroFormat(string text)

@@ -38,7 +38,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
         {
             if (_rs != null)
             {
-                if (_rs.State == 1)
+                if (_rs.State == ObjectState.adStateOpen)
                     _rs.Close();
                 _rs.Dispose();
             }
@@ -648,12 +648,12 @@ namespace it.priradex.pda.Tordavik.StockUsato
             txtInterni.Text = TextUtil.objectADestra(_rs.Fields["dbRIPINTE"].Value);
 
             txtDataScadBollo.Text = _rs.Fields["dDATSCADBOLLO"].Value.ToString();
-            txtDataEffRitiro.Text = _rs.Fields["dDATRIT"].Value.ToString();;
+            txtDataEffRitiro.Text = _rs.Fields["dDATRIT"].Value.ToString();
             txtValutazione.Text = TextUtil.objectADestra(_rs.Fields["dbPRERITE"].Value);
             txtPrVendita.Text = TextUtil.objectADestra(_rs.Fields["dbPREVENE"].Value);
             txtColore.Text = _rs.Fields["fkCOLORE"].Value.ToString();
 
-            txtFunzionario.Text = _rs.Fields["sFUNZIORIT"].Value.ToString();;
+            txtFunzionario.Text = _rs.Fields["sFUNZIORIT"].Value.ToString();
             txtMarca.Text = _rs.Fields["USA_DESMAR"].Value.ToString();
             txtModello.Text = TextUtil.ResizeModello(_rs.Fields["USA_DESMOD"].Value.ToString());
             txtQuotaz.Text = TextUtil.objectADestra(_rs.Fields["QUO_USAEURO"].Value);

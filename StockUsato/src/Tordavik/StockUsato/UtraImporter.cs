@@ -162,7 +162,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
 		/// </summary>
 		private string addMarca(string nome)
 		{
-			nome = it.priradex.pda.utils.TextUtil.SurroundedWithApex(nome);
+			nome = utils.TextUtil.SurroundedWithApex(nome);
 			
 			if (!marche.Contains(nome))
 			{
@@ -175,7 +175,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
 
 		private void addModello(string nome, string marca)
 		{
-			nome = it.priradex.pda.utils.TextUtil.SurroundedWithApex(it.priradex.pda.utils.TextUtil.ResizeModello(nome));
+			nome = utils.TextUtil.SurroundedWithApex(utils.TextUtil.ResizeModello(nome));
 			if (!modelli.Contains(nome))
 			{
 				modelli.Add(nome);
@@ -193,16 +193,12 @@ namespace it.priradex.pda.Tordavik.StockUsato
 							's','G','G','G','G'};
 			//importa tutte le colonne come stringa formattata
             ArrayList values = new ArrayList();
-			string s;
 			foreach (char t in FieldType)
 			{
 				if (t.Equals('s'))
-					SkipRows(ref row, 1);
+					SkipValues(ref row, 1);
 				else
-				{
-					s = NextValue(ref row);
-					values.Add(it.priradex.pda.utils.TextUtil.SurroundedWithApex(s));
-				}
+					values.Add(utils.TextUtil.SurroundedWithApex(NextValue(ref row)));
 			}
 			if (!values[8].ToString().Equals("''") && values[9].ToString().Equals("''"))
 			{
@@ -214,7 +210,7 @@ namespace it.priradex.pda.Tordavik.StockUsato
 		/// <summary>
 		/// skippa 'skippedValues' colonne
 		/// </summary>
-		private void SkipRows(ref string row, int skippedValues)
+		private void SkipValues(ref string row, int skippedValues)
 		{
 			while (row.Length >= 1 && skippedValues >= 1)
 			{
