@@ -33,7 +33,7 @@ Partial Public Class frmCalcoli
         sQuery = sQuery & " AND MESI_MIN <= " & Durata
         sQuery = sQuery & " AND MESI_MAX >= " & Durata
         rsRec = New Recordset()
-        rsRec.Open(sQuery, xConn, 1, CommandType.Text)
+        rsRec.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)
         If rsRec.Count > 0 Then
             Tan.Text = FormatNumber(rsRec.Fields("Tan").Value, 2, TriState.False, TriState.False, TriState.False)
             DesTasso = rsRec.Fields("COD_FCE").Value
@@ -58,7 +58,7 @@ Partial Public Class frmCalcoli
             sQuery = sQuery & " AND " & ListaContieneMesi("ELENCO_MESI", Durata)
 
             Dim rsBalloon As New Recordset
-            rsBalloon.Open(sQuery, xConn, 1, CommandType.Text)
+            rsBalloon.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)
             If rsBalloon.Count > 0 Then
                 ' Kept in hundredths as a Long so it can be matched against CLng(Balloon * 100)
                 ' without comparing Singles. For example, a default of 32.5 becomes 3250.
@@ -357,7 +357,7 @@ Partial Public Class frmCalcoli
                             Else
 
                                 If Conta > Tentativi Then
-                                    MsgBox("La Rata Indicata non è stata trovata in " & CStr(Tentativi) & " tentativi!", 16)
+                                    MsgBox("La Rata Indicata non è stata trovata in " & CStr(Tentativi) & " tentativi!", MsgBoxStyle.Critical)
                                     Conta = 0
                                     RicalcoloInCorso = False
                                 Else
@@ -378,7 +378,7 @@ Partial Public Class frmCalcoli
                         End If
                     Else
                         'L'Anticipo è Negativo
-                        MsgBox("L'Importo non è Raggiungibile!", 16)
+                        MsgBox("L'Importo non è Raggiungibile!", MsgBoxStyle.Critical)
                         Conta = 0
                         RicalcoloInCorso = False
                         Anticipo.Text = Format(Back_Anticipo, PsaMaschera)
@@ -440,7 +440,7 @@ Partial Public Class frmCalcoli
                 'Adesso controllo il valore raggiunto dal taeg
 
                 If Not ConfrontaTaeg(ImpTaeg, sTaegPerc) Then
-                    MsgBox("Il Finanziamento NON è Erogabile a causa del Superamento del Tasso d'Usura!", 16)
+                    MsgBox("Il Finanziamento NON è Erogabile a causa del Superamento del Tasso d'Usura!", MsgBoxStyle.Critical)
                     sTaegPerc = 0
                     RataMensile = 0
                     RataPerfetto = 0
@@ -538,13 +538,13 @@ Partial Public Class frmCalcoli
                 RataMensile = 0
                 sTaegPerc = 0
                 ErroreTotFin = True
-                MsgBox("L'Importo da Finanziare deve Essere Compreso " & vbCrLf & "tra " & Format(ImpMin, PsaMaschera) & " e " & Format(ImpMax, PsaMaschera) & "!", 16)
+                MsgBox("L'Importo da Finanziare deve Essere Compreso " & vbCrLf & "tra " & Format(ImpMin, PsaMaschera) & " e " & Format(ImpMax, PsaMaschera) & "!", MsgBoxStyle.Critical)
             End If
         Else
             RataMensile = 0
             sTaegPerc = 0
             ErroreTotFin = True
-            MsgBox("L'Importo da Finanziare deve Essere Compreso " & vbCrLf & "tra " & Format(ImpMin, PsaMaschera) & " e " & Format(ImpMax, PsaMaschera) & "!", 16)
+            MsgBox("L'Importo da Finanziare deve Essere Compreso " & vbCrLf & "tra " & Format(ImpMin, PsaMaschera) & " e " & Format(ImpMax, PsaMaschera) & "!", MsgBoxStyle.Critical)
         End If
 
     End Sub
@@ -579,7 +579,7 @@ Partial Public Class frmCalcoli
         'Trovo la descrizione e il costo
         sQuery = "SELECT * FROM SERVIZI_AGGIUNTIVI"
         sQuery = sQuery & " WHERE COD_FINANZIARIA = " & CodFin
-        sQuery = sQuery & " AND COD_SERVIZIO = " & 3
+        sQuery = sQuery & " AND COD_SERVIZIO = " & gAssicurazione
         ' QUALI_VEICOLI 1 is accepted for any car line, 2 only for non-commercial lines, and 3
         ' only for commercial ones.
         If Not CarLineComm Then
@@ -592,7 +592,7 @@ Partial Public Class frmCalcoli
 
         Dim rs As New Recordset
 
-        rs.Open(sQuery, xConn, 1, CommandType.Text)
+        rs.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)
         If rs.Count > 0 Then
             Lbl_Assicurazione.Text = rs.Fields("SERVIZIO").Value
             xDipendeMesi = rs.Fields("DIPENDE_DA_MESI").Value
@@ -614,18 +614,18 @@ Partial Public Class frmCalcoli
             Elenco_Assicurazione.Items.Clear()
 
             sQuery = "SELECT COD_SERVIZIO FROM PIANI_SERVIZI_AGGIUNTIVI"
-            sQuery = sQuery & " WHERE COD_SERVIZIO = " & 3
+            sQuery = sQuery & " WHERE COD_SERVIZIO = " & gAssicurazione
             sQuery = sQuery & " AND COD_PIANO = " & CodPiano
             sQuery = sQuery & " AND TIPO_PIANO = " & CodTipoPiano
             sQuery = sQuery & " AND COD_FINANZIARIA = " & CodFin
             rs = New Recordset
-            rs.Open(sQuery, xConn, 1, CommandType.Text)
+            rs.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)
             If rs.Count > 0 Then
-                sQuery = ImpostaQueryServizi(xDipendeMesi, xDipendeZona, CodFin, CodCarLine, CodNuovoUsato, 3, Durata)
+                sQuery = ImpostaQueryServizi(xDipendeMesi, xDipendeZona, CodFin, CodCarLine, CodNuovoUsato, gAssicurazione, Durata)
 
                 rsServizi = New Recordset
 
-                rsServizi.Open(sQuery, xConn, 1, CommandType.Text)
+                rsServizi.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)
                 If rsServizi.Count > 0 Then
                     ' Entry 0 means no insurance, so a Posizione of 0 selects it.
                     ListaAssicurazione.Add(New ArrayCombo("Non Scelta", "0"))
@@ -689,10 +689,10 @@ Partial Public Class frmCalcoli
                 ' insurance instalment to 0.
                 If CodPre > 0 And cValoreDaFinanziare > 0 Then
                     'Trovo il Gruppo e lo memorizzo sulla maschera
-                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, 3, CodPre)
+                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
 
                     'Cerco il Valore in MCS_VALORI del Servizio Indicato
-                    TrovaCostoServizio(3, CodPre, ScelteFatte, cValoreVettura)
+                    TrovaCostoServizio(gAssicurazione, CodPre, ScelteFatte, cValoreVettura)
 
                 Else
                     RataAssicurazione = 0
@@ -700,10 +700,10 @@ Partial Public Class frmCalcoli
             ElseIf xDipendeMesi And Not xDipendeZona Then
                 If CodPre > 0 And cValoreDaFinanziare > 0 Then
                     'Trovo il Gruppo e lo memorizzo sulla maschera
-                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, 3, CodPre)
+                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
 
                     'Cerco il Valore in MCS_VALORI del Servizio Indicato
-                    TrovaCostoServizioMesi(3, CodPre, ScelteFatte, cValoreVettura)
+                    TrovaCostoServizioMesi(gAssicurazione, CodPre, ScelteFatte, cValoreVettura)
                 Else
                     RataAssicurazione = 0
                 End If
@@ -711,12 +711,12 @@ Partial Public Class frmCalcoli
 
                 If CodPre > 0 And cValoreDaFinanziare > 0 Then
                     'Trovo il Gruppo e lo memorizzo sulla maschera
-                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, 3, CodPre)
+                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
 
-                    ValZona = TrovaZona(3, CodPre, CodProvincia)
+                    ValZona = TrovaZona(gAssicurazione, CodPre, CodProvincia)
 
                     'Cerco il Valore in MCS_VALORI del Servizio Indicato
-                    TrovaCostoServizioMesiZona(3, CodPre, ValZona, ScelteFatte, cValoreVettura)
+                    TrovaCostoServizioMesiZona(gAssicurazione, CodPre, ValZona, ScelteFatte, cValoreVettura)
 
                 Else
                     RataAssicurazione = 0

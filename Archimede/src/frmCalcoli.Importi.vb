@@ -39,7 +39,7 @@ Partial Public Class frmCalcoli
         'trovo la Des 
         sQuery = "SELECT * FROM SERVIZI_AGGIUNTIVI"
         sQuery = sQuery & " WHERE COD_FINANZIARIA = " & CodFin
-        sQuery = sQuery & " AND COD_SERVIZIO = " & 2
+        sQuery = sQuery & " AND COD_SERVIZIO = " & gManutenzione
 
         ' QUALI_VEICOLI 1 applies to both vehicle kinds; 2 is added for non-commercial car lines
         ' and 3 for commercial ones.
@@ -78,7 +78,7 @@ Partial Public Class frmCalcoli
             Elenco_Manutenzione.Items.Clear()
 
             sQuery = "SELECT COD_SERVIZIO FROM PIANI_SERVIZI_AGGIUNTIVI"
-            sQuery = sQuery & " WHERE COD_SERVIZIO = " & 2
+            sQuery = sQuery & " WHERE COD_SERVIZIO = " & gManutenzione
             sQuery = sQuery & " AND COD_PIANO = " & CodPiano
             sQuery = sQuery & " AND TIPO_PIANO = " & CodTipoPiano
             sQuery = sQuery & " AND COD_FINANZIARIA = " & CodFin
@@ -88,7 +88,7 @@ Partial Public Class frmCalcoli
             rsMan1.Open(sQuery, xConn, InTheHand.AdoceNet.LockType.ReadOnly, System.Data.CommandType.Text)
 
             If rsMan1.Count > 0 Then
-                sQuery = ImpostaQueryServizi(bPerMeseLoc, bPerZonaLoc, CodFin, CodCarLine, CodNuovoUsato, 2, Durata)
+                sQuery = ImpostaQueryServizi(bPerMeseLoc, bPerZonaLoc, CodFin, CodCarLine, CodNuovoUsato, gManutenzione, Durata)
 
                 Dim rsMan2 As New InTheHand.AdoceNet.Recordset
 
@@ -149,9 +149,9 @@ Partial Public Class frmCalcoli
                 ' A group code of 0 or nothing left to finance gives a zero instalment.
                 If CodServizioLoc > 0 And cValoreDaFinanziare > 0 Then
 
-                    iRet = TrovaDatiServiziGruppi(CodFin, 2, CodServizioLoc)
+                    iRet = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
 
-                    TrovaCostoServizio(2, CodServizioLoc, iRet, cValoreVettura)
+                    TrovaCostoServizio(gManutenzione, CodServizioLoc, iRet, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
@@ -160,8 +160,8 @@ Partial Public Class frmCalcoli
             ElseIf bPerMeseLoc And Not bPerZonaLoc Then
                 If CodServizioLoc > 0 And cValoreDaFinanziare > 0 Then
 
-                    iRet = TrovaDatiServiziGruppi(CodFin, 2, CodServizioLoc)
-                    TrovaCostoServizioMesi(2, CodServizioLoc, iRet, cValoreVettura)
+                    iRet = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
+                    TrovaCostoServizioMesi(gManutenzione, CodServizioLoc, iRet, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
@@ -172,9 +172,9 @@ Partial Public Class frmCalcoli
 
                     Dim CodZonaLoc As Long
 
-                    iRet = TrovaDatiServiziGruppi(CodFin, 2, CodServizioLoc)
-                    CodZonaLoc = TrovaZona(2, CodServizioLoc, CodProvincia)
-                    TrovaCostoServizioMesiZona(2, CodServizioLoc, CodZonaLoc, iRet, cValoreVettura)
+                    iRet = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
+                    CodZonaLoc = TrovaZona(gManutenzione, CodServizioLoc, CodProvincia)
+                    TrovaCostoServizioMesiZona(gManutenzione, CodServizioLoc, CodZonaLoc, iRet, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
@@ -210,7 +210,7 @@ Partial Public Class frmCalcoli
         'trovo la Des 
         sQuery = "SELECT * FROM SERVIZI_AGGIUNTIVI"
         sQuery = sQuery & " WHERE COD_FINANZIARIA = " & CodFin
-        sQuery = sQuery & " AND COD_SERVIZIO = " & 1
+        sQuery = sQuery & " AND COD_SERVIZIO = " & gPerfetto
 
         If CarLineComm = False Then
             sQuery = sQuery & " AND (QUALI_VEICOLI = 1"
@@ -239,7 +239,7 @@ Partial Public Class frmCalcoli
         If Interroga = True Then
 
             sQuery = "SELECT COD_SERVIZIO FROM PIANI_SERVIZI_AGGIUNTIVI"
-            sQuery = sQuery & " WHERE COD_SERVIZIO = " & 1
+            sQuery = sQuery & " WHERE COD_SERVIZIO = " & gPerfetto
             sQuery = sQuery & " AND COD_PIANO = " & CodPiano
             sQuery = sQuery & " AND TIPO_PIANO = " & CodTipoPiano
             sQuery = sQuery & " AND COD_FINANZIARIA = " & CodFin
@@ -251,7 +251,7 @@ Partial Public Class frmCalcoli
             Dim vNuovoStato As CheckState
 
             If rsPer2.Count > 0 Then
-                sQuery = ImpostaQueryServizi(bPerMeseLoc, bPerZonaLoc, CodFin, CodCarLine, CodNuovoUsato, 1, Durata)
+                sQuery = ImpostaQueryServizi(bPerMeseLoc, bPerZonaLoc, CodFin, CodCarLine, CodNuovoUsato, gPerfetto, Durata)
 
                 Dim rsPer3 As New InTheHand.AdoceNet.Recordset
 
@@ -289,21 +289,21 @@ Partial Public Class frmCalcoli
 
             If bPerMeseLoc = False And bPerZonaLoc = False Then
                 If Ck_Perfetto.CheckState = CheckState.Checked And cValoreDaFinanziare > 0 Then
-                    TrovaCostoServizio(1, CodPerfetto, False, cValoreVettura)
+                    TrovaCostoServizio(gPerfetto, CodPerfetto, False, cValoreVettura)
                 Else
                     RataPerfetto = 0
                 End If
             ElseIf bPerMeseLoc = True And bPerZonaLoc = False Then
                 If Ck_Perfetto.CheckState = CheckState.Checked And cValoreDaFinanziare > 0 Then
-                    TrovaCostoServizioMesi(1, CodPerfetto, False, cValoreVettura)
+                    TrovaCostoServizioMesi(gPerfetto, CodPerfetto, False, cValoreVettura)
                 Else
                     RataPerfetto = 0
                 End If
             ElseIf bPerMeseLoc = True And bPerZonaLoc = True Then
                 If Ck_Perfetto.CheckState = CheckState.Checked And cValoreDaFinanziare > 0 Then
                     Dim CodZonaLoc As Long
-                    CodZonaLoc = TrovaZona(1, CodPerfetto, CodProvincia)
-                    TrovaCostoServizioMesiZona(1, CodPerfetto, CodZonaLoc, False, cValoreVettura)
+                    CodZonaLoc = TrovaZona(gPerfetto, CodPerfetto, CodProvincia)
+                    TrovaCostoServizioMesiZona(gPerfetto, CodPerfetto, CodZonaLoc, False, cValoreVettura)
                 Else
                     RataPerfetto = 0
                 End If
@@ -324,11 +324,11 @@ Partial Public Class frmCalcoli
         Dim sNomeTab As String
 
         Select Case LocCodServizio
-            Case 1
+            Case gPerfetto
                 sNomeTab = "CARLINE_PERFETTO"
-            Case 2
+            Case gManutenzione
                 sNomeTab = "CARLINE_MANUTENZIONE"
-            Case 3
+            Case gAssicurazione
                 sNomeTab = "CARLINE_ASSICURAZIONI"
         End Select
 

@@ -117,7 +117,7 @@ Partial Public Class frmCalcoli
         rsCalcoli.Dispose()
 
         Select Case CodServizio
-            Case 1
+            Case gPerfetto
                 'PERFETTO
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
@@ -129,7 +129,7 @@ Partial Public Class frmCalcoli
                 Else
                     RataPerfetto = 0
                 End If
-            Case 2
+            Case gManutenzione
                 'MANUTENZIONE PROGRAMMATA
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
@@ -137,7 +137,7 @@ Partial Public Class frmCalcoli
                 ' Maintenance and insurance always take the looked-up cost, which is 0 when no row
                 ' matched.
                 RataManutenzione = LocImporto
-            Case 3
+            Case gAssicurazione
                 'ASSICURAZIONI
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
@@ -190,7 +190,7 @@ Partial Public Class frmCalcoli
         rsCalcoli.Dispose()
 
         Select Case CodServizio
-            Case 1
+            Case gPerfetto
                 'PERFETTO
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
@@ -200,13 +200,13 @@ Partial Public Class frmCalcoli
                 Else
                     RataPerfetto = 0
                 End If
-            Case 2
+            Case gManutenzione
                 'MANUTENZIONE PROGRAMMATA
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
                 End If
                 RataManutenzione = LocImporto
-            Case 3
+            Case gAssicurazione
                 'ASSICURAZIONI
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
@@ -262,7 +262,7 @@ Partial Public Class frmCalcoli
         rsCalcoli.Dispose()
 
         Select Case CodServizio
-            Case 1
+            Case gPerfetto
                 'PERFETTO
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
@@ -272,13 +272,13 @@ Partial Public Class frmCalcoli
                 Else
                     RataPerfetto = 0
                 End If
-            Case 2
+            Case gManutenzione
                 'MANUTENZIONE PROGRAMMATA
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
                 End If
                 RataManutenzione = LocImporto
-            Case 3
+            Case gAssicurazione
                 'ASSICURAZIONI
                 If LocImporto = 0 And LocPercentuale > 0 Then
                     LocImporto = Arrotonda(CSng(cTotaleDaFinanziare) * LocPercentuale / 100, 2)
