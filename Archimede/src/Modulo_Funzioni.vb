@@ -19,31 +19,27 @@ Module Modulo_Funzioni
     Public Const gRataAnticipata As Integer = 1
 
     Public Function ApplicationPath() As String
-        Dim percorso As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-
-        Dim str As String = System.IO.Path.GetDirectoryName(percorso)
-        Return str
+        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
     End Function
 
     Public Function resCodice(ByVal sStringa As String) As String
 
         ' The entry must contain Sep, and the code is the text before its first occurrence, so
         ' "01|Rome" gives "01".
-        Dim str As String = Mid(sStringa, 1, sStringa.IndexOf(Sep))
-        Return str
+        Return Mid(sStringa, 1, sStringa.IndexOf(Sep))
 
     End Function
 
     Public Function Convert_Save(ByVal Valore) As String
 
         Dim sVal As String = Valore
-        Dim intivo As Integer
+        Dim PosVirgola As Integer
 
         ' Only the first comma becomes a dot, so "1,5" gives "1.5" but "1,234,5" gives "1.234,5".
-        intivo = InStr(1, sVal, ",", CompareMethod.Text)
+        PosVirgola = InStr(1, sVal, ",", CompareMethod.Text)
 
-        If intivo > 0 Then
-            Mid(sVal, intivo, 1) = "."
+        If PosVirgola > 0 Then
+            Mid(sVal, PosVirgola, 1) = "."
         End If
 
         Return sVal
@@ -165,7 +161,7 @@ Module Modulo_Funzioni
 
         Dim TAEG_MEDIO As Double = 0
         Dim IRREXCEL() As Double
-        Dim statore As Integer
+        Dim Mese As Integer
         Dim nMesi As Integer = NUM_RATE
         Dim totRateDifferimento As Integer = 0
 
@@ -181,19 +177,19 @@ Module Modulo_Funzioni
             ReDim IRREXCEL(nMesi + 1)
 
             IRREXCEL(0) = -Capitale_per_Taeg
-            For statore = 1 To nMesi
+            For Mese = 1 To nMesi
                 If totRateDifferimento > 0 Then
-                    If statore <= totRateDifferimento Then
+                    If Mese <= totRateDifferimento Then
                         'se ho, ad esempio, 4 rate di differimento
                         'nelle pirme 4 mensilita non devo pagare la rata
-                        IRREXCEL(statore) = 0
+                        IRREXCEL(Mese) = 0
                     Else
-                        IRREXCEL(statore) = RATA
+                        IRREXCEL(Mese) = RATA
                     End If
                 Else
-                    IRREXCEL(statore) = RATA
+                    IRREXCEL(Mese) = RATA
                 End If
-            Next statore
+            Next Mese
             IRREXCEL(nMesi + 1) = VFG
 
         ElseIf TipoPag = gRataAnticipata Then
@@ -213,19 +209,19 @@ Module Modulo_Funzioni
                 IRREXCEL(0) = -Capitale_per_Taeg + RATA
             End If
 
-            For statore = 1 To nMesi - 1
+            For Mese = 1 To nMesi - 1
                 If totRateDifferimento > 0 Then
-                    If statore <= totRateDifferimento Then
+                    If Mese <= totRateDifferimento Then
                         'se ho, ad esempio, 4 rate di differimento
                         'nelle pirme 4 mensilita non devo pagare la rata
-                        IRREXCEL(statore) = 0
+                        IRREXCEL(Mese) = 0
                     Else
-                        IRREXCEL(statore) = RATA
+                        IRREXCEL(Mese) = RATA
                     End If
                 Else
-                    IRREXCEL(statore) = RATA
+                    IRREXCEL(Mese) = RATA
                 End If
-            Next statore
+            Next Mese
             IRREXCEL(nMesi) = VFG
 
         End If

@@ -27,9 +27,9 @@ Partial Public Class frmCalcoli
         End If
         ' The old code is compared before it is overwritten, so picking the same plan again does
         ' not trigger a recalculation.
-        Dim i As Boolean = (CodManutenzione <> CInt(Elenco_Manutenzione.SelectedItem.ToString))
+        Dim DatoCambiato As Boolean = (CodManutenzione <> CInt(Elenco_Manutenzione.SelectedItem.ToString))
         CodManutenzione = CInt(Elenco_Manutenzione.SelectedItem.ToString)
-        If i = True Then
+        If DatoCambiato = True Then
             ' A code of zero or less means no plan, so the rate is cleared instead of being looked
             ' up.
             If CodManutenzione > 0 Then
@@ -48,9 +48,9 @@ Partial Public Class frmCalcoli
         If Loading Then
             Exit Sub
         End If
-        Dim i As Boolean = (CodAssicurazione <> CInt(Elenco_Assicurazione.SelectedItem.ToString))
+        Dim DatoCambiato As Boolean = (CodAssicurazione <> CInt(Elenco_Assicurazione.SelectedItem.ToString))
         CodAssicurazione = CInt(Elenco_Assicurazione.SelectedItem.ToString)
-        If i = True Then
+        If DatoCambiato = True Then
             If CodAssicurazione > 0 Then
                 ImpostaAssicurazione(False)
             Else
@@ -69,11 +69,11 @@ Partial Public Class frmCalcoli
 
         ' The list shows whole percentages, which are stored as a fraction. For example, "20"
         ' becomes 0.2.
-        Dim i As Boolean = (PercVfg <> CSng(Elenco_Balloon.SelectedItem.ToString) / 100)
+        Dim DatoCambiato As Boolean = (PercVfg <> CSng(Elenco_Balloon.SelectedItem.ToString) / 100)
 
         PercVfg = CSng(Elenco_Balloon.SelectedItem.ToString) / 100
 
-        If i = True Then
+        If DatoCambiato = True Then
             ' Totals depend on the balloon share, so they are rebuilt before the rates unless
             ' NonControllareDati is set.
             If Not NonControllareDati Then
@@ -109,7 +109,7 @@ Partial Public Class frmCalcoli
 
     Private Sub Rata_Budget_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Rata_Budget.KeyDown
         ' Enter moves the focus away, which runs the LostFocus formatting.
-        If e.KeyCode = 13 Then
+        If e.KeyCode = System.Windows.Forms.Keys.Enter Then
             TabPage4.Focus()
         End If
     End Sub
@@ -145,13 +145,13 @@ Partial Public Class frmCalcoli
         End If
 
         ' If neither option is checked, 0 is passed.
-        Dim i As Long
+        Dim Paletto As Long
         If RadioButton1.Checked Then
-            i = 1
+            Paletto = 1
         ElseIf RadioButton2.Checked Then
-            i = 2
+            Paletto = 2
         End If
-        ApprossimaRataRichiesta(i)
+        ApprossimaRataRichiesta(Paletto)
     End Sub
 
 #End Region
