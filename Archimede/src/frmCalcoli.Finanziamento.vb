@@ -561,7 +561,7 @@ Partial Public Class frmCalcoli
         Dim Ser As String
         Dim xAdd As Boolean
         Dim ValZona As Long
-        Dim ScelteFatte As Boolean
+        Dim DipendeDaFascia As Boolean
         Dim Posizione As Long
 
         Cursor.Current = Cursors.WaitCursor
@@ -689,10 +689,10 @@ Partial Public Class frmCalcoli
                 ' insurance instalment to 0.
                 If CodPre > 0 And cValoreDaFinanziare > 0 Then
                     'Trovo il Gruppo e lo memorizzo sulla maschera
-                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
+                    DipendeDaFascia = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
 
                     'Cerco il Valore in MCS_VALORI del Servizio Indicato
-                    TrovaCostoServizio(gAssicurazione, CodPre, ScelteFatte, cValoreVettura)
+                    TrovaCostoServizio(gAssicurazione, CodPre, DipendeDaFascia, cValoreVettura)
 
                 Else
                     RataAssicurazione = 0
@@ -700,10 +700,10 @@ Partial Public Class frmCalcoli
             ElseIf xDipendeMesi And Not xDipendeZona Then
                 If CodPre > 0 And cValoreDaFinanziare > 0 Then
                     'Trovo il Gruppo e lo memorizzo sulla maschera
-                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
+                    DipendeDaFascia = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
 
                     'Cerco il Valore in MCS_VALORI del Servizio Indicato
-                    TrovaCostoServizioMesi(gAssicurazione, CodPre, ScelteFatte, cValoreVettura)
+                    TrovaCostoServizioMesi(gAssicurazione, CodPre, DipendeDaFascia, cValoreVettura)
                 Else
                     RataAssicurazione = 0
                 End If
@@ -711,12 +711,12 @@ Partial Public Class frmCalcoli
 
                 If CodPre > 0 And cValoreDaFinanziare > 0 Then
                     'Trovo il Gruppo e lo memorizzo sulla maschera
-                    ScelteFatte = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
+                    DipendeDaFascia = TrovaDatiServiziGruppi(CodFin, gAssicurazione, CodPre)
 
                     ValZona = TrovaZona(gAssicurazione, CodPre, CodProvincia)
 
                     'Cerco il Valore in MCS_VALORI del Servizio Indicato
-                    TrovaCostoServizioMesiZona(gAssicurazione, CodPre, ValZona, ScelteFatte, cValoreVettura)
+                    TrovaCostoServizioMesiZona(gAssicurazione, CodPre, ValZona, DipendeDaFascia, cValoreVettura)
 
                 Else
                     RataAssicurazione = 0

@@ -139,7 +139,7 @@ Partial Public Class frmCalcoli
         Else
 
             Dim CodServizioLoc As Long
-            Dim iRet As Boolean
+            Dim DipendeDaFascia As Boolean
 
             CodServizioLoc = CLng(Elenco_Manutenzione.SelectedItem.ToString)
 
@@ -149,9 +149,9 @@ Partial Public Class frmCalcoli
                 ' A group code of 0 or nothing left to finance gives a zero instalment.
                 If CodServizioLoc > 0 And cValoreDaFinanziare > 0 Then
 
-                    iRet = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
+                    DipendeDaFascia = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
 
-                    TrovaCostoServizio(gManutenzione, CodServizioLoc, iRet, cValoreVettura)
+                    TrovaCostoServizio(gManutenzione, CodServizioLoc, DipendeDaFascia, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
@@ -160,8 +160,8 @@ Partial Public Class frmCalcoli
             ElseIf bPerMeseLoc And Not bPerZonaLoc Then
                 If CodServizioLoc > 0 And cValoreDaFinanziare > 0 Then
 
-                    iRet = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
-                    TrovaCostoServizioMesi(gManutenzione, CodServizioLoc, iRet, cValoreVettura)
+                    DipendeDaFascia = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
+                    TrovaCostoServizioMesi(gManutenzione, CodServizioLoc, DipendeDaFascia, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
@@ -172,9 +172,9 @@ Partial Public Class frmCalcoli
 
                     Dim CodZonaLoc As Long
 
-                    iRet = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
+                    DipendeDaFascia = TrovaDatiServiziGruppi(CodFin, gManutenzione, CodServizioLoc)
                     CodZonaLoc = TrovaZona(gManutenzione, CodServizioLoc, CodProvincia)
-                    TrovaCostoServizioMesiZona(gManutenzione, CodServizioLoc, CodZonaLoc, iRet, cValoreVettura)
+                    TrovaCostoServizioMesiZona(gManutenzione, CodServizioLoc, CodZonaLoc, DipendeDaFascia, cValoreVettura)
 
                 Else
                     RataManutenzione = 0
