@@ -168,12 +168,11 @@ Partial Public Class frmCalcoli
         Dim Min As Integer
         Dim Step_Mesi As Integer
         Dim ScMese As Integer
-        Dim ScMini As Integer
+        Dim ScMeseSel As Integer
         Dim MeseSel As Integer = 0
 
         ScMese = 0
-        ScMini = 0
-        Dim Sistema_Passo_1 As Boolean = False
+        ScMeseSel = 0
 
         ' The current duration is captured before the list is cleared, so it can be restored if it
         ' still exists after the rebuild.
@@ -221,7 +220,7 @@ Partial Public Class frmCalcoli
                             ScMese = ListaDurate.Count - 1
                         End If
                         If MeseSel = Count Then
-                            ScMini = ListaDurate.Count - 1
+                            ScMeseSel = ListaDurate.Count - 1
                         End If
 
                         If rsRec.Fields("STEP_MESI").Value = 0 Then Exit For
@@ -248,8 +247,8 @@ Partial Public Class frmCalcoli
 
         ' A restored earlier choice wins over DurataDef. An earlier choice at index 0 counts as
         ' not found and falls back to the default.
-        If ScMini > 0 Then
-            Scelta = ScMini
+        If ScMeseSel > 0 Then
+            Scelta = ScMeseSel
         Else
             Scelta = ScMese
         End If
@@ -561,18 +560,18 @@ Partial Public Class frmCalcoli
     ''' Returns TASSO_RIFERIMENTO for the given plan type, plan, COD_FCE and number of months.
     ''' Returns 0 when no row matches. If several match, the first row is used.
     ''' </summary>
-    Public Function TrovaContr(ByVal ctp As Long, ByVal cp As Long, ByVal dt As String, ByVal d As Long) As Single
+    Public Function TrovaContr(ByVal LocTipoPiano As Long, ByVal LocCodPiano As Long, ByVal LocCodFce As String, ByVal LocNumMesi As Long) As Single
         Dim contr As Single = 0
         ' A separate recordset is used so this lookup does not replace the rsRec field used by the
         ' list fillers.
         Dim rsRecContr As Recordset
         sQuery = "SELECT * FROM MESI_CONTRIBUTI"
-        sQuery = sQuery & " WHERE TIPO_PIANO = " & ctp
-        sQuery = sQuery & " AND COD_PIANO = " & cp
-        ' dt is the only text value, so embedded apostrophes are doubled to keep the literal
+        sQuery = sQuery & " WHERE TIPO_PIANO = " & LocTipoPiano
+        sQuery = sQuery & " AND COD_PIANO = " & LocCodPiano
+        ' LocCodFce is the only text value, so embedded apostrophes are doubled to keep the literal
         ' intact. The numeric Long parameters are concatenated directly.
-        sQuery = sQuery & " AND COD_FCE = '" & Replace(dt, "'", "''") & "'"
-        sQuery = sQuery & " AND NUM_MESI = " & d
+        sQuery = sQuery & " AND COD_FCE = '" & Replace(LocCodFce, "'", "''") & "'"
+        sQuery = sQuery & " AND NUM_MESI = " & LocNumMesi
         rsRecContr = New Recordset
         rsRecContr.Open(sQuery, xConn, LockType.ReadOnly, CommandType.Text)
         If rsRecContr.Count > 0 Then
